@@ -247,9 +247,10 @@ Public Class FmAutoUpdate
             Dim appInfoHttpResponse As HttpWebResponse = HttpWebResponseUtility.CreateGetHttpWebResponse(url_KUASxSecretary_AppInformation, Nothing, Nothing, Nothing)
             Dim appInfoStreamReader As StreamReader = New StreamReader(appInfoHttpResponse.GetResponseStream, Encoding.GetEncoding("UTF-8"))
             Dim appInfoReadToEnd As String = appInfoStreamReader.ReadToEnd()
+            appInfoStreamReader.Close()
 
             Dim appInfoToken As JToken = JsonConvert.DeserializeObject(appInfoReadToEnd).Item("KUASxSecretary")("AutoUpdate")
-            Dim appNewVersion As String = appInfoToken("Version").ToString().Replace(".", "")
+            Dim appNewVersion As String = appInfoToken("version").ToString().Replace(".", "")
             Dim appNowVersion As Integer = Integer.Parse(YanLib.Core.Generic.GetAppVersion().Replace(".", ""))
 
             If appNowVersion < CDbl(appNewVersion) Then
@@ -291,6 +292,7 @@ Public Class FmAutoUpdate
                 Dim appInfoHttpResponse As HttpWebResponse = HttpWebResponseUtility.CreateGetHttpWebResponse(url_KUASxSecretary_AppInformation, Nothing, Nothing, Nothing)
                 Dim appInfoStreamReader As StreamReader = New StreamReader(appInfoHttpResponse.GetResponseStream, System.Text.Encoding.UTF8)
                 Dim appInfoReadToEnd As String = appInfoStreamReader.ReadToEnd()
+                appInfoStreamReader.Close()
 
                 Dim appInfoObject As JObject = JsonConvert.DeserializeObject(appInfoReadToEnd)
                 Dim appInfoToken As JToken = appInfoObject("KUASxSecretary")("KUASxSecretary")
@@ -300,9 +302,11 @@ Public Class FmAutoUpdate
 
                 Dim totalDownloadByte As Long = 0
 
+                Dim fileHttpResponse As HttpWebResponse = HttpWebResponseUtility.CreateGetHttpWebResponse(appInfoToken("url").ToString(), Nothing, Nothing, Nothing)
                 updateItemPreDic.Add("KUASxSecretary.exe", New List(Of String) From {appInfoToken("version").ToString(), _
                                                                                  appInfoToken("url").ToString(), _
-                                                                                 HttpWebResponseUtility.CreateGetHttpWebResponse(appInfoToken("url").ToString(), Nothing, Nothing, Nothing).ContentLength})
+                                                                                 fileHttpResponse.ContentLength})
+                fileHttpResponse.Close()
 
                 totalDownloadByte += Long.Parse(updateItemPreDic.First().Value(2))
 
@@ -403,6 +407,7 @@ Public Class FmAutoUpdate
             Dim appInfoHttpResponse As HttpWebResponse = HttpWebResponseUtility.CreateGetHttpWebResponse(url_KUASxSecretary_AppInformation, Nothing, Nothing, Nothing)
             Dim appInfoStreamReader As StreamReader = New StreamReader(appInfoHttpResponse.GetResponseStream, System.Text.Encoding.UTF8)
             Dim appInfoReadToEnd As String = appInfoStreamReader.ReadToEnd()
+            appInfoStreamReader.Close()
             Dim output As String = String.Empty
 
             Dim i As Integer = 0
