@@ -1,4 +1,3 @@
-Imports System.Diagnostics
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
@@ -8,13 +7,18 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' Starts the stand-in update server and AutoUpdate, and answers their windows, for the tests.
-Public Module Helpers
+' Starts the stand-in update server and AutoUpdate for a test, and ends them after it.
+Public MustInherit Class StandInServerTest
+    Implements IDisposable
 
-    Public ReadOnly BuildFolder As String = AppDomain.CurrentDomain.BaseDirectory
+    Protected ReadOnly BuildFolder As String = AppDomain.CurrentDomain.BaseDirectory
+    Protected ReadOnly ServerPort As Integer = FreePort()
+    Protected ReadOnly ServerLog As New List(Of String)
+    Private ReadOnly started As New List(Of Process)
+    Private ReadOnly forms As New List(Of FmAutoUpdate)
 
     ' A copy of the stand-in server's data folder, its appsinfo.json with oldText replaced by newText.
-    Public Function MakeServerFolder(Optional oldText As String = "", Optional newText As String = "") As String
+    Protected Function MakeServerFolder(Optional oldText As String = "", Optional newText As String = "") As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         FileIO.FileSystem.CopyDirectory(Path.Combine(BuildFolder, "..", "..", "..", "..", "..", "stubs", "UpdateServer", "data"), folder)
         Dim appsInfo As String = Path.Combine(folder, "applications", "appsinfo.json")
@@ -22,81 +26,70 @@ Public Module Helpers
         Return folder
     End Function
 
-    Public Function FreePort() As Integer
+    Protected Shared Function FreePort() As Integer
         Dim listener As New TcpListener(IPAddress.Loopback, 0)
         listener.Start()
         FreePort = CType(listener.LocalEndpoint, IPEndPoint).Port
         listener.Stop()
     End Function
 
-    ' Runs the stand-in server on folder; its log lines gather in log.
-    Public Function StartServer(port As Integer, folder As String, log As List(Of String)) As Process
-        Dim server As Process = StartMono("UpdateServer.exe", port & " """ & folder & """", Nothing)
-        AddHandler server.OutputDataReceived, Sub(sender, e) If e.Data IsNot Nothing Then SyncLock log : log.Add(e.Data) : End SyncLock
+    ' Runs the stand-in server on folder; its log lines gather in ServerLog.
+    Protected Function StartServer(folder As String) As Process
+        Dim server As Process = StartMono("UpdateServer.exe", ServerPort & " """ & folder & """", Nothing)
+        AddHandler server.OutputDataReceived, Sub(sender, e) If e.Data IsNot Nothing Then SyncLock ServerLog : ServerLog.Add(e.Data) : End SyncLock
         server.BeginOutputReadLine()
-        WaitFor(Function() log.Count > 0)
+        WaitFor(Function() ServerLog.Count > 0)
         Return server
     End Function
 
-    Public Function Requested(log As List(Of String), file As String) As Boolean
-        SyncLock log
-            Return log.Exists(Function(line) line.Contains("/applications/" & file & " "))
+    Protected Function Requested(file As String) As Boolean
+        SyncLock ServerLog
+            Return ServerLog.Exists(Function(line) line.Contains("/applications/" & file & " "))
         End SyncLock
     End Function
 
     ' Runs a program of the build folder under Mono, as the README's start command does.
-    Public Function StartMono(program As String, arguments As String, proxyPort As Integer?) As Process
+    Protected Function StartMono(program As String, arguments As String, proxyPort As Integer?) As Process
         Dim info As New ProcessStartInfo("mono", """" & Path.Combine(BuildFolder, program) & """ " & arguments)
         info.UseShellExecute = False
         info.RedirectStandardOutput = True
         info.EnvironmentVariables("MONO_IOMAP") = "all"
         If proxyPort.HasValue Then info.EnvironmentVariables("http_proxy") = "http://127.0.0.1:" & proxyPort.Value
-        Return Process.Start(info)
+        Return Track(Process.Start(info))
     End Function
 
-    Public Sub WaitFor(condition As Func(Of Boolean))
-        Dim watch As Stopwatch = Stopwatch.StartNew()
-        Do Until condition()
-            Assert.True(watch.Elapsed.TotalSeconds < 30, "timed out")
-            Thread.Sleep(200)
-        Loop
-    End Sub
-
-    Public Function XDoTool(arguments As String) As String
-        Dim info As New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Using tool As Process = Process.Start(info)
-            XDoTool = tool.StandardOutput.ReadToEnd().Trim()
-            tool.WaitForExit()
-        End Using
+    Protected Function Track(started As Process) As Process
+        Me.started.Add(started)
+        Return started
     End Function
 
-    ' The X window whose title matches the pattern, once it is shown.
-    Public Function WaitForWindow(pattern As String) As String
-        Dim window As String = ""
-        WaitFor(Function()
-                    window = XDoTool("search --onlyvisible --name """ & pattern & """")
-                    Return window <> ""
-                End Function)
-        Return window.Split(ControlChars.Lf)(0)
+    ' Opens the window in this process, as the program's start does, with the proxy at the stand-in
+    ' server, and waits for its listing.
+    Protected Function OpenForm() As FmAutoUpdate
+        WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & ServerPort)
+        Dim form As FmAutoUpdate = CType(UiHost.Invoke(New Func(Of FmAutoUpdate)(Function()
+                                                                                     Dim shown As New FmAutoUpdate()
+                                                                                     shown.Show()
+                                                                                     Return shown
+                                                                                 End Function)), FmAutoUpdate)
+        forms.Add(form)
+        WaitFor(Function() form.PanelDownload.Visible)
+        Return form
     End Function
 
-    ' The main window of another process, once it has grown from the check panel to the listing.
-    Public Function WaitForListing() As String
-        Dim window As String = WaitForWindow("^AutoUpdate_v")
-        WaitFor(Function() Integer.Parse(XDoTool("getwindowgeometry --shell " & window).Split(ControlChars.Lf).First(Function(line) line.StartsWith("HEIGHT=")).Substring(7)) > 200)
-        Return window
-    End Function
-
-    ' Answers the message box of another process with a key press; xdotool stays a second more, since
-    ' the download's loop over the running processes fails on one that ends while it reads its name.
-    Public Sub PressInBox(key As String)
-        XDoTool("windowactivate --sync " & WaitForWindow("^AutoUpdate$") & " key " & key & " sleep 1")
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each form As FmAutoUpdate In forms
+            UiHost.Invoke(New Action(AddressOf form.Dispose))
+        Next
+        For Each process As Process In started
+            If Not process.HasExited Then process.Kill()
+        Next
     End Sub
 
     ' The UI thread of the windows that the tests open in this process.
-    Private ReadOnly UiHost As Control = StartUiThread()
+    Private Shared ReadOnly UiHost As Control = StartUiThread()
 
-    Private Function StartUiThread() As Control
+    Private Shared Function StartUiThread() As Control
         Dim ready As New ManualResetEvent(False)
         Dim host As Control = Nothing
         Dim ui As New Thread(Sub()
@@ -112,22 +105,16 @@ Public Module Helpers
         Return host
     End Function
 
-    ' Opens the window in this process, as the program's start does, with the proxy at the stand-in server.
-    Public Function OpenForm(proxyPort As Integer) As FmAutoUpdate
-        WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & proxyPort)
-        Return CType(UiHost.Invoke(New Func(Of FmAutoUpdate)(Function()
-                                                                 Dim form As New FmAutoUpdate()
-                                                                 form.Show()
-                                                                 Return form
-                                                             End Function)), FmAutoUpdate)
-    End Function
-
-    Public Sub CloseForm(form As FmAutoUpdate)
-        UiHost.Invoke(New Action(AddressOf form.Dispose))
+    Protected Shared Sub WaitFor(condition As Func(Of Boolean))
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        Do Until condition()
+            Assert.True(watch.Elapsed.TotalSeconds < 30, "timed out")
+            Thread.Sleep(200)
+        Loop
     End Sub
 
     ' Waits for a message box of this process, closes it and returns its text.
-    Public Function TakeBox() As String
+    Protected Shared Function TakeBox() As String
         Dim box As Form = Nothing
         WaitFor(Function()
                     box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Text = "AutoUpdate" AndAlso f.Visible)
@@ -137,4 +124,35 @@ Public Module Helpers
         box.Invoke(New Action(AddressOf box.Close))
     End Function
 
-End Module
+    Protected Shared Function XDoTool(arguments As String) As String
+        Dim info As New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using tool As Process = Process.Start(info)
+            XDoTool = tool.StandardOutput.ReadToEnd().Trim()
+            tool.WaitForExit()
+        End Using
+    End Function
+
+    ' The X window whose title matches the pattern, once it is shown.
+    Protected Shared Function WaitForWindow(pattern As String) As String
+        Dim window As String = ""
+        WaitFor(Function()
+                    window = XDoTool("search --onlyvisible --name """ & pattern & """")
+                    Return window <> ""
+                End Function)
+        Return window.Split(ControlChars.Lf)(0)
+    End Function
+
+    ' The main window of another process, once it has grown from the check panel to the listing.
+    Protected Shared Function WaitForListing() As String
+        Dim window As String = WaitForWindow("^AutoUpdate_v")
+        WaitFor(Function() Integer.Parse(XDoTool("getwindowgeometry --shell " & window).Split(ControlChars.Lf).First(Function(line) line.StartsWith("HEIGHT=")).Substring(7)) > 200)
+        Return window
+    End Function
+
+    ' Answers the message box of another process with a key press; xdotool stays a second more, since
+    ' the download's loop over the running processes fails on one that ends while it reads its name.
+    Protected Shared Sub PressInBox(key As String)
+        XDoTool("windowactivate --sync " & WaitForWindow("^AutoUpdate$") & " key " & key & " sleep 1")
+    End Sub
+
+End Class
