@@ -24,8 +24,7 @@ Public Class FormTests
     Public Sub RefreshListsWhatTheServerNowLists()
         StartServer(serverFolder)
         Dim form As FmAutoUpdate = OpenForm()
-        Dim appsInfo As String = Path.Combine(serverFolder, "applications", "appsinfo.json")
-        File.WriteAllText(appsInfo, File.ReadAllText(appsInfo).Replace("2.0.0.0", "2.1.0.0"))
+        EditAppsInfo(serverFolder, "2.0.0.0", "2.1.0.0")
 
         form.Invoke(New Action(AddressOf form.RefreshToolStripMenuItem.PerformClick))
 

@@ -21,10 +21,14 @@ Public MustInherit Class StandInServerTest
     Protected Function MakeServerFolder(Optional oldText As String = "", Optional newText As String = "") As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         FileIO.FileSystem.CopyDirectory(Path.Combine(BuildFolder, "..", "..", "..", "..", "..", "stubs", "UpdateServer", "data"), folder)
-        Dim appsInfo As String = Path.Combine(folder, "applications", "appsinfo.json")
-        If oldText <> "" Then File.WriteAllText(appsInfo, File.ReadAllText(appsInfo).Replace(oldText, newText))
+        If oldText <> "" Then EditAppsInfo(folder, oldText, newText)
         Return folder
     End Function
+
+    Protected Shared Sub EditAppsInfo(folder As String, oldText As String, newText As String)
+        Dim appsInfo As String = Path.Combine(folder, "applications", "appsinfo.json")
+        File.WriteAllText(appsInfo, File.ReadAllText(appsInfo).Replace(oldText, newText))
+    End Sub
 
     Protected Shared Function FreePort() As Integer
         Dim listener As New TcpListener(IPAddress.Loopback, 0)
