@@ -17,8 +17,9 @@ Public Class FormSettings
 
         ' ContentAlignment counts 1, 2, 4 (top row), 16, 32, 64 (middle row), 256, 512, 1024 (bottom row).
         Dim screenArea As Rectangle = Screen.FromControl(form).WorkingArea
-        Dim row As Integer = CInt(Math.Log(position, 2)) \ 4
-        Dim column As Integer = CInt(Math.Log(position, 2)) Mod 4
+        Dim cell As Integer = CInt(Math.Log(position, 2))
+        Dim row As Integer = cell \ 4
+        Dim column As Integer = cell Mod 4
         form.StartPosition = FormStartPosition.Manual
         form.Location = New Point(screenArea.Left + (screenArea.Width - size.Width) * column \ 2,
                                   screenArea.Top + (screenArea.Height - size.Height) * row \ 2)
