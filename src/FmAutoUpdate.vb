@@ -235,6 +235,10 @@ Public Class FmAutoUpdate
     Private WithEvents ClientDownloadDll As New WebClient
     Private Sub ClientDownloadDll_DownloadFileCompleted(sender As Object, e As AsyncCompletedEventArgs) Handles ClientDownloadDll.DownloadFileCompleted
         ' Download Newtonsoft.Json.dll completed, check the AutoUpdate version whether update.
+        If e.Error IsNot Nothing Then
+            MsgBox("無法連線至檔案下載伺服器，請確認網路連線狀況後再次嘗試。", vbMsgBoxSetForeground + vbCritical, "AutoUpdate")
+            Process.GetCurrentProcess.Kill()
+        End If
         CheckAutoUpdateVersion()
 
     End Sub
@@ -250,10 +254,10 @@ Public Class FmAutoUpdate
             appInfoStreamReader.Close()
 
             Dim appInfoToken As JToken = JsonConvert.DeserializeObject(appInfoReadToEnd).Item("KUASxSecretary")("AutoUpdate")
-            Dim appNewVersion As String = appInfoToken("version").ToString().Replace(".", "")
-            Dim appNowVersion As Integer = Integer.Parse(YanLib.Core.Generic.GetAppVersion().Replace(".", ""))
+            Dim appNewVersion As New Version(appInfoToken("version").ToString())
+            Dim appNowVersion As New Version(YanLib.Core.Generic.GetAppVersion())
 
-            If appNowVersion < CDbl(appNewVersion) Then
+            If appNowVersion < appNewVersion Then
 
                 Select Case MsgBox("目前有更新版本的 AutoUpdate.exe (" + appInfoToken("version").ToString() + ")，" + _
                                    "是否前往下載頁面？" + vbCrLf + vbCrLf + _
@@ -347,7 +351,7 @@ Public Class FmAutoUpdate
         Dim downloadByte As Long = 0
 
         For Each t As KeyValuePair(Of String, Long) In updateItemIokDic
-            downloadByte = t.Value
+            downloadByte += t.Value
         Next
 
         pbTotalDownloadCount.Value = CInt(downloadByte + e.BytesReceived)
@@ -360,13 +364,21 @@ Public Class FmAutoUpdate
 
     Private Sub UpdateWebClient_DownloadFileCompleted(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs) Handles UpdateWebClient.DownloadFileCompleted
 
+        If e.Error IsNot Nothing Then
+            MsgBox("無法連線至檔案下載伺服器，請確認網路連線狀況後再次嘗試。", vbMsgBoxSetForeground + vbCritical, "AutoUpdate")
+            _isDownloadNow = False
+            btnDownload.Visible = True
+            RefreshToolStripMenuItem.Enabled = True
+            Return
+        End If
+
         lbPBTotalCount.Text = (Math.Ceiling((CDbl(pbTotalDownloadCount.Value) / CDbl(pbTotalDownloadCount.Maximum)) * 100)).ToString().PadLeft(3, " "c) + "%"
 
         updateItemIokDic.Add(updateItemPreDic.First().Key, Long.Parse(updateItemPreDic.First().Value(2)))
         updateItemPreDic.Remove(updateItemPreDic.First().Key)
 
         If updateItemPreDic.Count <> 0 Then
-            UpdateWebClient.DownloadFileAsync(New Uri(updateItemPreDic.First().Value(2)), Application.StartupPath + "\" + updateItemPreDic.First().Key)
+            UpdateWebClient.DownloadFileAsync(New Uri(updateItemPreDic.First().Value(1)), Application.StartupPath + "\" + updateItemPreDic.First().Key)
         Else
             pbNowFileByte.Value = pbNowFileByte.Maximum
             lbPBNowFileByte.Text = "100%"
@@ -380,7 +392,7 @@ Public Class FmAutoUpdate
                     Process.Start(Application.StartupPath + "\" + "KUASxSecretary.exe")
                     Process.GetCurrentProcess.Kill()
 
-                Catch ex As System.Reflection.TargetInvocationException
+                Catch ex As Win32Exception
 
                     MsgBox("檔案無法開啟！請確認下載無誤後再次嘗試。", vbMsgBoxSetForeground + vbCritical, "AutoUpdate")
 
@@ -389,7 +401,8 @@ Public Class FmAutoUpdate
             Finally
 
                 _isDownloadNow = False
-                btnDownload.Enabled = True
+                btnDownload.Visible = True
+                RefreshToolStripMenuItem.Enabled = True
 
             End Try
 
@@ -417,7 +430,7 @@ Public Class FmAutoUpdate
                 output += i.ToString() + ". " + item.ToString() + vbCrLf
             Next
 
-            output.Trim(vbCrLf)
+            output = output.Trim(vbCrLf.ToCharArray())
 
             MsgBox(output, vbMsgBoxSetForeground + MsgBoxStyle.Information, "AutoUpdate")
 

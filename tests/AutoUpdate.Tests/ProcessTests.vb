@@ -26,6 +26,25 @@ Public Class ProcessTests
     End Sub
 
     <Fact>
+    Public Sub FailedDownloadShowsTheNetworkErrorAndCanBeTriedAgain()
+        Dim serverFolder As String = MakeServerFolder()
+        StartServer(serverFolder)
+        Dim served As String = Path.Combine(serverFolder, "applications", "KUASxSecretary", "KUASxSecretary.exe")
+        Dim autoUpdate As Process = StartMono("AutoUpdate.exe", "", ServerPort)
+        Dim window As String = WaitForListing()
+        File.Move(served, served & ".away")
+
+        XDoTool("mousemove --window " & window & " 474 122 click 1")
+        PressInBox("Return")
+        PressInBox("Return")
+        File.Move(served & ".away", served)
+        XDoTool("mousemove --window " & window & " 474 122 click 1")
+        PressInBox("Return")
+
+        Assert.Equal("KUASxSecretary 2.0.0.0 started", autoUpdate.StandardOutput.ReadToEnd().Trim())
+    End Sub
+
+    <Fact>
     Public Sub NewerAutoUpdateIsOfferedAndTheProgramEnds()
         StartServer(MakeServerFolder("""version"": ""1.0.0.0""", """version"": ""9.9.9.9"""))
         Dim autoUpdate As Process = StartMono("AutoUpdate.exe", "", ServerPort)
