@@ -137,7 +137,7 @@ Public Class FmAutoUpdate
             totalDownloadByte += Long.Parse(item.Value(2))
         Next
 
-        updateItemIokDic.Clear()
+        updateItemDoneDic.Clear()
 
         pbTotalDownloadCount.Maximum = CInt(totalDownloadByte)
         pbTotalDownloadCount.Minimum = 0
@@ -301,7 +301,7 @@ Public Class FmAutoUpdate
                 Dim appInfoObject As JObject = JsonConvert.DeserializeObject(appInfoReadToEnd)
                 Dim appInfoToken As JToken = appInfoObject("KUASxSecretary")("KUASxSecretary")
 
-                updateItemIokDic.Clear()
+                updateItemDoneDic.Clear()
                 updateItemPreDic.Clear()
 
                 Dim totalDownloadByte As Long = 0
@@ -350,7 +350,7 @@ Public Class FmAutoUpdate
 
         Dim downloadByte As Long = 0
 
-        For Each t As KeyValuePair(Of String, Long) In updateItemIokDic
+        For Each t As KeyValuePair(Of String, Long) In updateItemDoneDic
             downloadByte += t.Value
         Next
 
@@ -360,7 +360,7 @@ Public Class FmAutoUpdate
 
     End Sub
 
-    Private updateItemIokDic As New Dictionary(Of String, Long)
+    Private updateItemDoneDic As New Dictionary(Of String, Long)
 
     Private Sub UpdateWebClient_DownloadFileCompleted(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs) Handles UpdateWebClient.DownloadFileCompleted
 
@@ -374,7 +374,7 @@ Public Class FmAutoUpdate
 
         lbPBTotalCount.Text = (Math.Ceiling((CDbl(pbTotalDownloadCount.Value) / CDbl(pbTotalDownloadCount.Maximum)) * 100)).ToString().PadLeft(3, " "c) + "%"
 
-        updateItemIokDic.Add(updateItemPreDic.First().Key, Long.Parse(updateItemPreDic.First().Value(2)))
+        updateItemDoneDic.Add(updateItemPreDic.First().Key, Long.Parse(updateItemPreDic.First().Value(2)))
         updateItemPreDic.Remove(updateItemPreDic.First().Key)
 
         If updateItemPreDic.Count <> 0 Then
