@@ -65,7 +65,7 @@ Public Class FmAutoUpdate
                 threadCheckVersion.Start()
 
             Case Else
-                threadCheckDll = New Thread(AddressOf CheckDllAndDonwload)
+                threadCheckDll = New Thread(AddressOf CheckDllAndDownload)
                 threadCheckDll.Start()
 
         End Select
@@ -189,7 +189,7 @@ Public Class FmAutoUpdate
 
     End Sub
 
-    Private BasicFloderDropboxPath As String = "http://updates.example/applications/KUASxSecretary"
+    Private BasicFolderDropboxPath As String = "http://updates.example/applications/KUASxSecretary"
     ' Apps information file
     Private url_KUASxSecretary_AppInformation As String = "http://updates.example/applications/appsinfo.json"
 
@@ -197,9 +197,9 @@ Public Class FmAutoUpdate
 
 #End Region
 
-#Region " CheckDllAndDonwload "
+#Region " CheckDllAndDownload "
 
-    Private Sub CheckDllAndDonwload()
+    Private Sub CheckDllAndDownload()
 
         Try
             If Not My.Computer.FileSystem.FileExists(Application.StartupPath + "\" + "Newtonsoft.Json.dll") Then
@@ -207,7 +207,7 @@ Public Class FmAutoUpdate
                                    "按下是 (Yes) 開始進行下載作業，否 (No) 結束程式。", vbYesNo + vbCritical + vbMsgBoxSetForeground, "AutoUpdate")
 
                     Case vbYes
-                        ClientDownloadDll.DownloadFileAsync(New Uri(BasicFloderDropboxPath + "/DownloadFile/Required/Newtonsoft.Json.dll"), Application.StartupPath + "\" + "Newtonsoft.Json.dll")
+                        ClientDownloadDll.DownloadFileAsync(New Uri(BasicFolderDropboxPath + "/DownloadFile/Required/Newtonsoft.Json.dll"), Application.StartupPath + "\" + "Newtonsoft.Json.dll")
 
                     Case Else
                         Environment.Exit(Environment.ExitCode)
