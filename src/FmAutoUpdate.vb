@@ -356,7 +356,7 @@ Public Class FmAutoUpdate
 
         pbTotalDownloadCount.Value = CInt(downloadByte + e.BytesReceived)
 
-        lbPBTotalCount.Text = (Math.Ceiling((CDbl(pbTotalDownloadCount.Value) / CDbl(pbTotalDownloadCount.Maximum)) * 100)).ToString().PadLeft(3, " "c) + "%"
+        lbPBTotalCount.Text = (Math.Ceiling((pbTotalDownloadCount.Value / pbTotalDownloadCount.Maximum) * 100)).ToString().PadLeft(3, " "c) + "%"
 
     End Sub
 
@@ -372,7 +372,7 @@ Public Class FmAutoUpdate
             Return
         End If
 
-        lbPBTotalCount.Text = (Math.Ceiling((CDbl(pbTotalDownloadCount.Value) / CDbl(pbTotalDownloadCount.Maximum)) * 100)).ToString().PadLeft(3, " "c) + "%"
+        lbPBTotalCount.Text = (Math.Ceiling((pbTotalDownloadCount.Value / pbTotalDownloadCount.Maximum) * 100)).ToString().PadLeft(3, " "c) + "%"
 
         updateItemDoneDic.Add(updateItemPreDic.First().Key, Long.Parse(updateItemPreDic.First().Value(2)))
         updateItemPreDic.Remove(updateItemPreDic.First().Key)
